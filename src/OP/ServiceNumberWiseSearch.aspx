@@ -1,4 +1,4 @@
-<%@ Page Language="VB" AutoEventWireup="false" CodeFile="ServiceNumberWiseSearch.aspx.vb" Inherits="OP_ServiceNumberWiseSearch" %>
+<%@ Page Language="VB" AutoEventWireup="false" CodeBehind="ServiceNumberWiseSearch.aspx.vb" Inherits="OP_ServiceNumberWiseSearch" %>
 
 <!DOCTYPE html PUBLIC "-//W3C//DTD XHTML 1.0 Transitional//EN" "http://www.w3.org/TR/xhtml1/DTD/xhtml1-transitional.dtd">
 <html xmlns="http://www.w3.org/1999/xhtml">
@@ -48,7 +48,7 @@
     <asp:ScriptManager ID="ScriptManager1" runat="server">
     </asp:ScriptManager>
     <div>
-        <asp:UpdatePanel ID="UpdatePanel1" runat="server" style="height:100%;">
+        <asp:UpdatePanel ID="UpdatePanel1" runat="server">
             <ContentTemplate>
                
                 <table style="width:100%">
@@ -123,6 +123,8 @@
                                 <td style="width: 10%;" class="PInfoTd">
                                     <img id="imgPatient" class="PLink" style="width: 20px;" src='<%# IIf(Eval("PtPhoto").ToString() = "", "../Img/nophoto.png", Eval("Photo") & "/" & Eval("PtPhoto"))%>'
                                         data-ptno='<%#Eval("PT_NO")%>' alt="" />
+                                </td>
+                                <td style="width: 10%;">
                                     <%# Container.DataItem("SAC_ALIAS").ToString().Replace(".", "") & ". " & Container.DataItem("PTC_PTNAME")%>
                                 </td>
                                 <td style="width: 10%;">
