@@ -65,6 +65,41 @@ Public Class PageTests
         Return Driver.FindElements(By.CssSelector("#gvDetails tr.Selectedrow")).Select(Function(row) row.Text).ToArray()
     End Function
 
+    Function Dialog() As String
+        Return Driver.FindElement(By.CssSelector(".ui-dialog-title")).Text & ": " & Driver.FindElement(By.CssSelector(".ui-dialog-content")).Text
+    End Function
+
+    <Fact>
+    Sub OpensWithJQueryUIButtonsAndNoScriptError()
+        Assert.Contains("ui-button", Driver.FindElement(By.Id("btnshow")).GetAttribute("class"))
+        Assert.Empty(Driver.Manage().Logs.GetLog(LogType.Browser).Where(Function(entry) entry.Level = LogLevel.Severe AndAlso Not entry.Message.Contains("favicon")))
+    End Sub
+
+    <Fact>
+    Sub EmptyBoxWarnsAndFocusesTheBox()
+        Search("")
+        Assert.Equal("Warning: Enter Service Number", Dialog())
+        Assert.Equal("txtserviceno", Driver.SwitchTo().ActiveElement().GetAttribute("id"))
+    End Sub
+
+    <Fact>
+    Sub TwelveResultsPageAsTenAndTwo()
+        For i = 1 To 12
+            AddPatient("1", "TT1" & i, "PG" & (100 + i), "Ms", "Patient" & i, "Female")
+        Next
+        Search("PG")
+        Assert.Equal(10, Rows().Length)
+        Driver.FindElement(By.CssSelector(".dt-paging-button[data-dt-idx='1']")).Click()
+        Assert.Equal({"PG111", "PG112"}, Rows().Select(Function(row) row.Split(" "c)(0)))
+    End Sub
+
+    <Fact>
+    Sub F12ShowsHi()
+        Driver.FindElement(By.TagName("body")).SendKeys(Keys.F12)
+        Assert.Equal("hi", Driver.SwitchTo().Alert().Text)
+        Driver.SwitchTo().Alert().Accept()
+    End Sub
+
     <Fact>
     Sub PrefixSearchListsOnlyTheSessionsHospital()
         Search("ts100")
@@ -82,6 +117,7 @@ Public Class PageTests
         Search("TS100")
         Search("NOSUCH")
         Assert.Empty(Rows())
+        Assert.Equal("Warning: No data found", Dialog())
     End Sub
 
     <Fact>

@@ -11,6 +11,11 @@
     <link href="../jqueryui/css/cupertino/jquery-ui-1.10.0.custom.css" rel="stylesheet"
         type="text/css" />
     <link href="../CSS/jquery-DT-pagination.css" rel="stylesheet" type="text/css" />
+    <script src="../node_modules/jquery/dist/jquery.min.js" type="text/javascript"></script>
+    <script src="../node_modules/jquery-ui/dist/jquery-ui.min.js" type="text/javascript"></script>
+    <script src="../node_modules/chosen-js/chosen.jquery.min.js" type="text/javascript"></script>
+    <script src="../node_modules/datatables.net/js/dataTables.min.js" type="text/javascript"></script>
+    <script src="../js/Common.js" type="text/javascript"></script>
 <script type="text/javascript">
 
     
@@ -29,7 +34,7 @@
             });
         });
 
-        $(".PInfoTd").bind("click", function () {
+        $(document).on("click", ".PInfoTd", function () {
 
             var strptNo = $(this).find('.PLink').attr('data-ptno');
 

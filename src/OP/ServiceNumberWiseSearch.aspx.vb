@@ -69,7 +69,7 @@ Public Class OP_ServiceNumberWiseSearch
                 End If
             Else
                 genfun.RunScript(Me, "ShowError('Warning','" + "Enter Service Number " + "');", False)
-                txtserviceno.Focus()
+                ScriptManager1.SetFocus(txtserviceno)
                 Return
             End If
         Catch ex As Exception
@@ -98,7 +98,7 @@ Public Class OP_ServiceNumberWiseSearch
             chkstart.Checked = True
             rptserviceno.DataSource = Nothing
             rptserviceno.DataBind()
-            txtserviceno.Focus()
+            ScriptManager1.SetFocus(txtserviceno)
         Catch ex As Exception
             genfun.AddToLogFile("Method : " + System.Reflection.MethodBase.GetCurrentMethod().Name + " , Exception: " + ex.Message + " Exception Path : " + System.Web.HttpContext.Current.Request.RawUrl, ex, "", "")
         End Try
