@@ -15,6 +15,7 @@ Public Class PageTests
         options.AddArguments("--headless", "--no-sandbox", "--disable-gpu", "--disable-background-networking", "--disable-component-update", "--disable-sync")
         options.SetLoggingPreference(LogType.Browser, LogLevel.All)
         Driver = New ChromeDriver(ChromeDriverService.CreateDefaultService("/usr/bin", "chromedriver"), options)
+        Driver.Manage().Timeouts().ImplicitWait = TimeSpan.FromSeconds(5)
         Driver.Navigate().GoToUrl(Site & "ServiceNumberWiseSearch.aspx")
     End Sub
 
@@ -91,6 +92,17 @@ Public Class PageTests
         Assert.Equal(10, Rows().Length)
         Driver.FindElement(By.CssSelector(".dt-paging-button[data-dt-idx='1']")).Click()
         Assert.Equal({"PG111", "PG112"}, Rows().Select(Function(row) row.Split(" "c)(0)))
+    End Sub
+
+    <Fact>
+    Sub PhotoClickOpensThatPatientsRecord()
+        Search("TS100")
+        Driver.FindElements(By.CssSelector(".PInfoTd"))(1).Click()
+        Driver.SwitchTo().Frame(Driver.FindElement(By.CssSelector(".ui-dialog iframe")))
+        Assert.Contains("UHID TT2", Driver.FindElement(By.Id("form1")).Text)
+        Assert.Contains("Patient Name Mrs. Sita", Driver.FindElement(By.Id("form1")).Text)
+        Driver.Navigate().GoToUrl(Site & "home.aspx?Page=Patient&PtNo=TT3")
+        Assert.Equal("No patient found", Driver.FindElement(By.TagName("body")).Text)
     End Sub
 
     <Fact>

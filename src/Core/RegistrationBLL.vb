@@ -1,13 +1,19 @@
 Namespace Cylaza.Mediware.CAS.Core
     Public Class RegistrationBLL
+        Const SelectPatients = "SELECT ptc_servno, pt_no, ptd_date, ptphoto, sac_alias, ptc_ptname, sex FROM patient WHERE hocode = @hocode AND "
+
         ''' <summary>
         ''' The hospital's patients whose service number starts with serviceNo (fromStarting) or
         ''' equals it.
         ''' </summary>
         Public Function GetServiceNumberWiseSearch(serviceNo As String, hospitalCode As String, fromStarting As Boolean) As DataTable
-            Return GetTable("SELECT ptc_servno, pt_no, ptd_date, ptphoto, sac_alias, ptc_ptname, sex FROM patient WHERE hocode = @hocode AND " &
-                If(fromStarting, "starts_with(ptc_servno, @servno)", "ptc_servno = @servno") & " ORDER BY ptc_servno",
+            Return GetTable(SelectPatients & If(fromStarting, "starts_with(ptc_servno, @servno)", "ptc_servno = @servno") & " ORDER BY ptc_servno",
                 "@servno", serviceNo, "@hocode", hospitalCode)
+        End Function
+
+        ''' <summary>The hospital's patient with that UHID.</summary>
+        Public Function GetPatient(ptNo As String, hospitalCode As String) As DataTable
+            Return GetTable(SelectPatients & "pt_no = @ptno", "@ptno", ptNo, "@hocode", hospitalCode)
         End Function
 
         ''' <summary>Runs the query on the HIS connection; values holds parameter names and values in turn.</summary>
