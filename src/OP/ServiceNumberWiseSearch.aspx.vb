@@ -48,7 +48,7 @@ Public Class OP_ServiceNumberWiseSearch
             If sno <> "" Then
                 ' chkstart.Checked switches the search to numbers that start with the entered
                 ' text.
-                Dim table As DataTable = _registrationBLL.GetServiceNumberWiseSearch(sno.ToString, Session("hocode"), chkstart.Checked)
+                Dim table As DataTable = _registrationBLL.GetServiceNumberWiseSearch(sno, Session("hocode"), chkstart.Checked)
                 If table.Rows.Count > 0 Then
                     Dim dc As New DataColumn
                     dc.ColumnName = "Photo"
